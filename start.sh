@@ -30,7 +30,7 @@ if [ -n "$missing" ]; then
   DEBIAN_FRONTEND=noninteractive apt-get install -y $missing >>logs/apt.log 2>&1
 fi
 [ -f node_modules/jquery/dist/jquery.min.js ] || npm install --no-audit --no-fund >logs/npm.log 2>&1
-dotnet build src/App.vbproj -nologo -v q >logs/build.log 2>&1 || { cat logs/build.log; exit 1; }
+dotnet build src/App.vbproj -nologo -v q >logs/build.log 2>&1 || { cat logs/build.log >&2; exit 1; }
 
 mysqladmin ping >/dev/null 2>&1 || service mariadb start >logs/mariadb.log 2>&1
 mysql -u root <<SQL

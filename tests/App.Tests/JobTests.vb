@@ -115,8 +115,7 @@ Public Class JobTests
     Public Sub ClearingTheSearchEmptiesTheBoxesAndShowsAllAgain()
         AddDonor(9008, name:="Asha Rao") : AddScreening(9008)
         AddDonor(9009, name:="Binu Das") : AddScreening(9009)
-        Dim page As PageClient = PageClient.SignedIn().Post("txtDonorNameSearch", "Asha", "btnSearch", "Search")
-        page.Post("btnClear", "Clear")
+        Dim page As PageClient = PageClient.SignedIn().Post("txtDonorNameSearch", "Asha", "btnClear", "Clear")
         Assert.Equal("", page.Value("txtDonorNameSearch"))
         Assert.Equal(2, page.GridRows().Count)
     End Sub
