@@ -1,5 +1,3 @@
-Imports Cylaza.Sysatro.CAS.Core
-
 Namespace Cylaza.Sysatro.CAS.Domain
     ''' <summary>
     ''' The blood bank's data access for the Donor Screening page, against MariaDB through the

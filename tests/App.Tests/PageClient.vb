@@ -1,6 +1,3 @@
-Imports System.Net
-Imports System.Web
-
 ''' <summary>
 ''' Test helper: a client of the running site that keeps the session cookie and posts a page back
 ''' with its own form fields, as a browser does, plus the values a test gives.
