@@ -1443,6 +1443,7 @@ Partial Class BloodBank_DonorScreening
                 dv = dt.DefaultView
                 DRPBloodPolarity.DataSource = dv
                 DRPBloodPolarity.Items.Clear()
+                DRPBloodPolarity.SelectedIndex = -1
                 DRPBloodPolarity.DataTextField = "alias"
                 DRPBloodPolarity.DataValueField = "alias"
                 DRPBloodPolarity.DataBind()

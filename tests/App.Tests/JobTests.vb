@@ -165,9 +165,14 @@ Public Class JobTests
     <Fact>
     Public Sub ChangingTheBloodGroupReloadsThePolarityList()
         AddDonor(9014)
-        Dim page As PageClient = PageClient.SignedIn().LoadDonor(9014).Save("DRPbloodGroups", "B")
+        Scalar("UPDATE BB_DONOR SET DNC_GROUP = NULL WHERE DNC_ID = 9014")
+        Dim page As PageClient = PageClient.SignedIn().LoadDonor(9014).Save("DRPbloodGroups", "B", "DRPBloodPolarity", "Positive")
         Assert.Equal({"*--Select--", "Positive", "Negative"}, page.Options("DRPBloodPolarity"))
         Assert.Contains("ShowError('Warning','Please select polarity');", page.Html)
+        Assert.Equal(0, ScreeningCount(9014))
+        page.Save("DRPBloodPolarity", "Positive")
+        Assert.Contains("ShowSuccess();", page.Html)
+        Assert.Equal("BPOS", Scalar("SELECT BST_BLOODGROUP FROM BB_SCREENING WHERE BST_DONORID = 9014"))
     End Sub
 
     <Fact>
