@@ -26,8 +26,8 @@ Partial Class BloodBank_DonorScreening
             _genfun.CheckSession()
             clear()
             ' clear() runs first so the donor loaded from searchid is not wiped. A zero or
-            ' non-numeric searchid loads nothing.
-            If Val(Request("searchid").Trim) > 0 Then
+            ' non-numeric or missing searchid loads nothing.
+            If Val(Trim(Request("searchid"))) > 0 Then
                 txtDonorID.Value = Val(Request("searchid").Trim)
                 GetDonorDetails(Val(Request("searchid").Trim))
             End If
@@ -654,7 +654,7 @@ Partial Class BloodBank_DonorScreening
                     IBloodScreeningTestDto.RHtypeBloodGroup = "N"
                 End If
                 ' A group and polarity both chosen must have produced a code in validateData. If
-                ' not, the throw is only logged by the catch below and nothing is saved.
+                ' not, the catch below logs the throw and reports it, and nothing is saved.
                 If Len(Trim(sBloodGroup)) > 0 Then
                     IBloodScreeningTestDto.BloodGroup = Trim(sBloodGroup)
                 Else
@@ -827,8 +827,8 @@ Partial Class BloodBank_DonorScreening
             IBloodScreeningTestDto.HemoglobinLevel = Val(txtHemoglobin.Value)
             IBloodScreeningTestDto.LabTech = hidTechnician.Value.Trim
             Dim ScreeningdateinDateFormat As Date = Nothing
-            ' The date must match dd/MM/yyyy, the format the form fills in. The throw is only
-            ' logged by the catch below, so the user gets no error dialog for it.
+            ' The date must match dd/MM/yyyy, the format the form fills in. The catch below logs the
+            ' throw and shows the save error.
             Dim falseReason As Boolean = genFun.ConvertToDate(txtScreeningDate.Value, ScreeningdateinDateFormat, "dd/MM/yyyy")
 
             If falseReason = False Then
@@ -866,6 +866,8 @@ Partial Class BloodBank_DonorScreening
             ''---------Log Error--------------------
             Dim objGenFunction As New GenFunction
             objGenFunction.AddToLogFile("Method : " & System.Reflection.MethodInfo.GetCurrentMethod.Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            RunScript("ShowError('Warning','Sorry, Unable to save...Something went wrong ');", False)
+            RunScript("$('#btnRegistration').removeAttr('disabled');", True)
         End Try
     End Sub
 

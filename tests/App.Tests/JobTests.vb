@@ -24,7 +24,7 @@ Public Class JobTests
     Public Sub OpeningThePageBindsListsLimitsGridAndTechnician()
         AddDonor(9001) : AddScreening(9001)
         AddDonor(9002, branch:="TSL") : AddScreening(9002)
-        Dim page As PageClient = PageClient.SignedIn()
+        Dim page As PageClient = PageClient.SignedIn().Open("/src/DonorScreening.aspx")
         Assert.Equal({"*--Select--", "FAM", "REP", "VOL"}, page.Options("cmbDonorType"))
         Assert.Equal({"*--Select--", "A", "AB", "B", "O"}, page.Options("DRPbloodGroups"))
         Assert.Equal({"--Select--", "Positive", "Negative"}, page.Options("DRPBloodPolarity"))

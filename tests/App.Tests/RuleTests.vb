@@ -14,6 +14,7 @@ Public Class RuleTests
     <InlineData("Blood volume cannot be blank", "txtBloodVolume", "")>
     <InlineData("Lab Technican Name cannot be blank", "txtTechnician", "")>
     <InlineData("Screening Date cannot be blank", "txtScreeningDate", "")>
+    <InlineData("Sorry, Unable to save...Something went wrong ", "txtScreeningDate", "2026-12-16")>
     <InlineData("Specify reason, if not recommended", "DRPstatus", "N")>
     <InlineData("DBP must be greater than 60 ", "txtDBP", "59")>
     <InlineData("DBP must be less than 100 ", "txtDBP", "101")>
