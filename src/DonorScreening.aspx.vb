@@ -59,7 +59,7 @@ Partial Class BloodBank_DonorScreening
     End Sub
 
 
-    Private Sub RunScript(Script As [String], Optional ByVal addScriptTag As Boolean = False)
+    Private Sub RunScript(Script As String, Optional ByVal addScriptTag As Boolean = False)
         If addScriptTag = True Then
             ' Wrapping in document ready makes the script run after the page's elements and jQuery
             ' are available. Callers passing False get the script run as soon as the block is
@@ -69,7 +69,7 @@ Partial Class BloodBank_DonorScreening
         ' Scripts registered under the same type and key are emitted only once. The timestamp
         ' alone repeats within a second, so the Rnd fraction is appended to keep keys from several
         ' calls in one request apart, for example the timestamp digits followed by "0.7055475".
-        ScriptManager.RegisterClientScriptBlock(Me, Me.[GetType](), DateTime.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(1500)), Script, True)
+        ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), DateTime.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(1500)), Script, True)
     End Sub
 
 
@@ -536,7 +536,7 @@ Partial Class BloodBank_DonorScreening
                 ' last bleed is stored at midnight, the donor is allowed on D+90.
                 Dim dNextAdviedBleeding As Date = DateAdd(DateInterval.Day, iIntervalsOrdered, dAllowedBleedtime)
                 LBLdonorHistory.Text &= "Bleeded                    : " & dtBleeding.Rows(0)("Bleeded").ToString & " Times <br /> <br />"
-                LBLdonorHistory.Text &= "Last Bleeded Date          : " & genFun.GetDateString(CType(dtBleeding.Rows(0)("LastBleeded"), Date), "dd/MM/yyyy hh:mm tt") & "<br /> <br />"
+                LBLdonorHistory.Text &= "Last Bleeded Date          : " & genFun.GetDateString(dtBleeding.Rows(0)("LastBleeded"), "dd/MM/yyyy hh:mm tt") & "<br /> <br />"
                 LBLdonorHistory.Text &= "Next Adviced Bleeding Date : From " & genFun.GetDateString(dNextAdviedBleeding, "dd/MM/yyyy hh:mm tt") & "<br /> <br />"
                 ' While blocked, the entry fields and the save button are disabled on the client.
                 ' The checklists are disabled on the server and stay so until a later load
