@@ -527,14 +527,14 @@ Partial Class BloodBank_DonorScreening
             Dim dtBleeding As New DataTable
             dtBleeding = dalBloodBank.DonorBleededHistory(DonorID.ToString, Trim(Session("HoCode")))
             If (dtBleeding.Rows.Count > 0 AndAlso dtBleeding.Rows(0)("Bleeded") > 0) Then
-                Dim iIntervalsOrdered As Integer = dtBleeding.Rows(0)("BTN_BLEEDGAP")
-                Dim dAllowedBleedtime As Date = dtBleeding.Rows(0)("LastBleeded")
+                Dim iBleedGap As Integer = dtBleeding.Rows(0)("BTN_BLEEDGAP")
+                Dim dLastBleeded As Date = dtBleeding.Rows(0)("LastBleeded")
                 ' The next advised date is the last bleed time plus BTN_BLEEDGAP days, time of day
                 ' included. The block below compares today's date at midnight against it. Example:
                 ' a last bleed on day D at 14:30 with a gap of 90 gives D+90 at 14:30, so the
                 ' donor stays blocked through all of day D+90 and is allowed from D+91. If the
                 ' last bleed is stored at midnight, the donor is allowed on D+90.
-                Dim dNextAdviedBleeding As Date = DateAdd(DateInterval.Day, iIntervalsOrdered, dAllowedBleedtime)
+                Dim dNextAdviedBleeding As Date = DateAdd(DateInterval.Day, iBleedGap, dLastBleeded)
                 LBLdonorHistory.Text &= "Bleeded                    : " & dtBleeding.Rows(0)("Bleeded").ToString & " Times <br /> <br />"
                 LBLdonorHistory.Text &= "Last Bleeded Date          : " & genFun.GetDateString(dtBleeding.Rows(0)("LastBleeded"), "dd/MM/yyyy hh:mm tt") & "<br /> <br />"
                 LBLdonorHistory.Text &= "Next Adviced Bleeding Date : From " & genFun.GetDateString(dNextAdviedBleeding, "dd/MM/yyyy hh:mm tt") & "<br /> <br />"
@@ -829,9 +829,9 @@ Partial Class BloodBank_DonorScreening
             Dim ScreeningdateinDateFormat As Date = Nothing
             ' The date must match dd/MM/yyyy, the format the form fills in. The catch below logs the
             ' throw and shows the save error.
-            Dim falseReason As Boolean = genFun.ConvertToDate(txtScreeningDate.Value, ScreeningdateinDateFormat, "dd/MM/yyyy")
+            Dim bValidDate As Boolean = genFun.ConvertToDate(txtScreeningDate.Value, ScreeningdateinDateFormat, "dd/MM/yyyy")
 
-            If falseReason = False Then
+            If bValidDate = False Then
                 Throw New Exception("Invalid Screening Date")
             End If
             IBloodScreeningTestDto.ScreeningDate = ScreeningdateinDateFormat
@@ -875,11 +875,11 @@ Partial Class BloodBank_DonorScreening
         Dim dalBloodBank As New BloodBankBLL
         Dim dtBleeding As DataTable = dalBloodBank.DonorBleededHistory(DonorID.ToString, Trim(Session("HoCode")))
         If (dtBleeding.Rows.Count > 0 AndAlso dtBleeding.Rows(0)("Bleeded") > 0) Then
-            Dim iIntervalsOrdered As Integer = dtBleeding.Rows(0)("BTN_BLEEDGAP")
+            Dim iBleedGap As Integer = dtBleeding.Rows(0)("BTN_BLEEDGAP")
             Dim dLastBleeded As Date = dtBleeding.Rows(0)("LastBleeded")
             ' This is the same interval rule GetDonorDetails uses to block the form. The two must
             ' stay in step, or the form and the save will disagree about the same donor.
-            Return DateTime.Now.Date < DateAdd(DateInterval.Day, iIntervalsOrdered, dLastBleeded)
+            Return DateTime.Now.Date < DateAdd(DateInterval.Day, iBleedGap, dLastBleeded)
         End If
         Return False
     End Function
